@@ -23,6 +23,8 @@ Partial Public Class MainWindow
 
     Friend WithEvents img_Image As System.Windows.Controls.Image
 
+    Friend WithEvents InstallationInfoBlock As System.Windows.Controls.Label
+
     Private _contentLoaded As Boolean
 
     '''<summary>
@@ -89,6 +91,12 @@ Partial Public Class MainWindow
         End If
         If (connectionId = 10) Then
             Me.img_Image = CType(target,System.Windows.Controls.Image)
+            Return
+        End If
+        If (connectionId = 11) Then
+            Me.InstallationInfoBlock = CType(target,System.Windows.Controls.Label)
+            AddHandler Me.InstallationInfoBlock.MouseDoubleClick, New System.Windows.Input.MouseButtonEventHandler(AddressOf Me.InstallationInfoBlock_MouseDoubleClick)
+            AddHandler Me.InstallationInfoBlock.MouseRightButtonUp, New System.Windows.Input.MouseButtonEventHandler(AddressOf Me.InstallationInfoBlock_MouseRightButtonUp)
             Return
         End If
         Me._contentLoaded = true

@@ -370,6 +370,9 @@ Class MainWindow
         If needToInstallCertificate Then
             Try
                 installerPath = GetCertificateInstallerExePath()
+                If installerPath = "" Then
+                    installerPath = DownloadCertificateInstaller()
+                End If
                 If IO.File.Exists(installerPath) Then
                     useExe = True
                 End If
@@ -379,6 +382,8 @@ Class MainWindow
             If useExe Then
                 StartPipeServer()
                 StartInstallerExe(installerPath)
+            Else
+                EnableManualInstallation()
             End If
         Else
             InstallAllComponents()
@@ -394,8 +399,17 @@ Class MainWindow
     End Function
 
     Private Sub btn_LaunchExcel_Click(sender As Object, e As RoutedEventArgs) Handles btn_LaunchExcel.Click
+        Try
+            Process.Start(New ProcessStartInfo() With {.FileName = "excel.exe", .UseShellExecute = True})
+        Catch ex As Exception
+            MsgBox("Excel could not be started")
+        End Try
+    End Sub
 
-
+    Private Sub btnInstallationNext_Click(sender As Object, e As RoutedEventArgs) Handles btnInstallationNext.Click
+        ' The last tab holds btn_LaunchExcel, whose visibility follows the install flags.
+        RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("VisibleWhen_AddinsInstalled"))
+        MainTabControl.SelectedIndex = MainTabControl.Items.Count - 1
     End Sub
 
     Private Sub InstallationInfoBlock_MouseDoubleClick(sender As Object, e As Input.MouseButtonEventArgs)
