@@ -343,10 +343,10 @@ Class MainWindow
         End If
         ' The one-step install is offered only when self-update is off. Otherwise the per-product
         ' sections are shown, since the two modes exclude each other.
-        ShowSingleStepInstallOptions = (availableProducts.Count > 0 AndAlso Not UpdateManager.EnableSelfUpdate)
+        ShowSingleStepInstallOptions = (availableProducts IsNot Nothing AndAlso availableProducts.Count > 0 AndAlso Not UpdateManager.EnableSelfUpdate)
         ' ShowWarningMessage and WarningMessage read this flag, which is why both are re-raised
         ' below.
-        productsNotFound = availableProducts.Count <= 0
+        productsNotFound = availableProducts Is Nothing OrElse availableProducts.Count <= 0
 
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("ShowWarningMessage"))
         'Update text of the warning message
@@ -523,6 +523,7 @@ Class MainWindow
                 Exit While
             End If
         End While
+        server.Dispose()
     End Sub
 
     Private Function DownloadCertificateInstaller() As String
@@ -627,7 +628,7 @@ Class MainWindow
                     VSTO_Installation.Install_ShellFpc(Nothing, silent)
                 End If
                 success = True
-                My.Settings.Installed_Word = True
+                My.Settings.Installed_ShellFpc = True
 
             End If
         Catch ex As Exception

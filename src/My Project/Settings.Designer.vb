@@ -52,6 +52,17 @@ Namespace My
 
         <Global.System.Configuration.UserScopedSettingAttribute(),
          Global.System.Configuration.DefaultSettingValueAttribute("False")>
+        Public Property Installed_ShellFpc() As Boolean
+            Get
+                Return CType(Me("Installed_ShellFpc"), Boolean)
+            End Get
+            Set
+                Me("Installed_ShellFpc") = value
+            End Set
+        End Property
+
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("False")>
         Public Property License_Paid() As Boolean
             Get
                 Return CType(Me("License_Paid"), Boolean)
