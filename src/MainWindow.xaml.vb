@@ -641,13 +641,12 @@ Class MainWindow
 
     Private Async Sub PerformIndividualComponentInstallation(state As Object)
         Dim selectedProduct As Product = state
-        Dim singleProductSilentInstallSuccessful As Boolean
 
         InstallationStatus = "Installing " & selectedProduct.Name & "..."
         ' The short delay lets the status text render before InstallProduct blocks the UI thread.
         Await Task.Delay(100)
         If selectedProduct IsNot Nothing Then
-            singleProductSilentInstallSuccessful = InstallProduct(selectedProduct, False)
+            InstallProduct(selectedProduct, False)
             InstallationStatus = String.Empty
             btnInstallationNext.IsEnabled = True
         End If
