@@ -64,9 +64,9 @@ Class MainWindow
         End Get
     End Property
 
-    Private Sub uc_SizeChanged(sender As Object,
-                               e As SizeChangedEventArgs) _
-                           Handles Me.SizeChanged
+    Private Sub MainWindow_SizeChanged(sender As Object,
+                                       e As SizeChangedEventArgs) _
+                                   Handles Me.SizeChanged
         ' The half sizes are computed and raise nothing themselves, so they are refreshed on every
         ' resize.
         RaiseEvent PropertyChanged(Me, New PropertyChangedEventArgs("Half_ActualWidth"))
@@ -444,8 +444,8 @@ Class MainWindow
     End Function
 
     Private Function GetCertificateInstallerExePath() As String
-        Dim exePath As String = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location)
-        Dim result As String = IO.Path.Combine(exePath, "Evrinix_Certificate_Installer.exe")
+        Dim exeFolder As String = IO.Path.GetDirectoryName(Reflection.Assembly.GetExecutingAssembly.Location)
+        Dim result As String = IO.Path.Combine(exeFolder, "Evrinix_Certificate_Installer.exe")
 
         If Not IO.File.Exists(result) Then
             result = ""
@@ -565,9 +565,9 @@ Class MainWindow
     Private Function IsAdministrator() As Boolean
         Dim result As Boolean = False
 
-        Dim elevatedRights As New Security.Principal.WindowsPrincipal(Security.Principal.WindowsIdentity.GetCurrent())
+        Dim currentPrincipal As New Security.Principal.WindowsPrincipal(Security.Principal.WindowsIdentity.GetCurrent())
         ' True only if the current token carries a claim whose value is exactly this SID string.
-        Dim admin = elevatedRights.Claims.FirstOrDefault(Function(c) c.Value = "S-1-5-32-544")
+        Dim admin = currentPrincipal.Claims.FirstOrDefault(Function(c) c.Value = "S-1-5-32-544")
         result = admin IsNot Nothing
 
         Return result
